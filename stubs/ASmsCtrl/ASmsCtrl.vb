@@ -16,10 +16,10 @@ Public Class PictureMessage
         If b.Length < 62 OrElse b(0) <> 66 OrElse b(1) <> 77 OrElse b(28) <> 1 Then Return 0
         Dim w = BitConverter.ToInt32(b, 18), h = BitConverter.ToInt32(b, 22)
         If w < 1 OrElse w > 255 OrElse h < 1 OrElse h > 255 Then Return 0
-        Dim stride = ((w + 31) \ 32) * 4, message As New List(Of Byte) From {&H30, 2, 0, 0, 0, w, h, 1}
+        Dim stride = ((w + 31) \ 32) * 4, start = BitConverter.ToInt32(b, 10), message As New List(Of Byte) From {&H30, 2, 0, 0, 0, w, h, 1}
         ' BMP rows go bottom up; the picture goes from the top down, 8 pixels a byte, 1 for black
         For n = 0 To w * h - 1
-            Dim x = n Mod w, v = b(BitConverter.ToInt32(b, 10) + (h - 1 - n \ w) * stride + x \ 8) >> (7 - x Mod 8) And 1
+            Dim x = n Mod w, v = b(start + (h - 1 - n \ w) * stride + x \ 8) >> (7 - x Mod 8) And 1
             If n Mod 8 = 0 Then message.Add(0)
             If (BitConverter.ToInt32(b, 14 + b(14) + v * 4) And &HFFFFFF) = 0 Then message(message.Count - 1) += CByte(128 >> n Mod 8)
         Next
