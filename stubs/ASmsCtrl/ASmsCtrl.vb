@@ -10,14 +10,13 @@ Public Class PictureMessage
     Public BitmapFile As String, PictureType As Integer
     Private Parts As List(Of String)
 
-    ' Splits the picture message of BitmapFile into parts; 0 when it is no 1-bit BMP of at most 255x255.
     Public Function Encode() As Integer
         Dim b = If(IO.File.Exists(BitmapFile), IO.File.ReadAllBytes(BitmapFile), {})
         If b.Length < 62 OrElse b(0) <> 66 OrElse b(1) <> 77 OrElse b(28) <> 1 Then Return 0
         Dim w = BitConverter.ToInt32(b, 18), h = BitConverter.ToInt32(b, 22)
         If w < 1 OrElse w > 255 OrElse h < 1 OrElse h > 255 Then Return 0
         Dim stride = ((w + 31) \ 32) * 4, start = BitConverter.ToInt32(b, 10), message As New List(Of Byte) From {&H30, 2, 0, 0, 0, w, h, 1}
-        ' BMP rows go bottom up; the picture goes from the top down, 8 pixels a byte, 1 for black
+        ' BMP rows go bottom up; the picture top down, 8 pixels a byte, 1 for black
         For n = 0 To w * h - 1
             Dim x = n Mod w, v = b(start + (h - 1 - n \ w) * stride + x \ 8) >> (7 - x Mod 8) And 1
             If n Mod 8 = 0 Then message.Add(0)
@@ -40,7 +39,6 @@ Public Class PictureMessageClass : Inherits PictureMessage : End Class
 Public Class GsmOut
     Public Device, MessageRecipient, LogFile, MessageData As String, DeviceSpeed, MessageType, LastError As Integer
 
-    ' Sends MessageData as one SMS with a user data header in PDU mode.
     Public Sub Send()
         Dim digits = MessageRecipient.TrimStart("+"c)
         Dim number = Text.RegularExpressions.Regex.Replace(digits & If(digits.Length Mod 2 = 1, "F", ""), "(.)(.)", "$2$1")
