@@ -58,6 +58,7 @@ Module Module1
 
             ' Send the message
             o_GsmOut.Send()
+            If o_GsmOut.LastError <> 0 Then Exit For
 
         Next i
 
@@ -65,7 +66,7 @@ Module Module1
         ' if this value is "0" this means that the command was succesful, else it failed.
         ' You can use the GetErrorDescription if you need more information of the error code
         ' returned.
-        If (o_GsmOut.LastError = 0) Then
+        If (o_GsmOut.LastError = 0 And MessageParts > 0) Then
 
             ' Message was delivered successfully
             WriteLine("")
